@@ -1,0 +1,60 @@
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+
+Imports ToolsFun
+Imports MyDBTools.DBSQLTool
+
+Public Class FrmSysBaseUserPicker
+    Inherits System.Web.UI.Page
+
+    Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        If Not IsPostBack Then
+            Dim webDDLmg As DropDownList
+            Dim cConn As SqlClient.SqlConnection = Nothing
+            '取得部份代碼內容--------------------------------------------------
+            Dim tblCodeSupplier As DataTable = DB.DbSum.DAT.BaseCodeDT.GetDepCodeDT(Nothing, Nothing, Nothing, Nothing, cConn)
+
+            webDDLmg = ctl_DepCode
+            WebDDListFun.SetItems(webDDLmg, tblCodeSupplier, "......", Nothing, False, False)
+            ctl_DepCode = webDDLmg
+        End If
+    End Sub
+
+    Protected Sub btnList_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnList.Click
+
+
+        Dim tmpFunction As String
+        Dim tmpWhere As String
+
+
+        Dim tmpParameters As New MyDBTools.DBBaseTool.ParameterCollection
+
+        If Server.HtmlEncode(ctl_DepCode.SelectedValue) <> Nothing Then
+            tmpWhere &= " And depCode=@parDepCode "
+            tmpParameters.Add(GetSqlParameter("@parDepCode", Server.HtmlEncode(ctl_DepCode.SelectedValue), SqlDbType.VarChar))
+        End If
+
+        If Server.HtmlEncode(ctl_usrAlias.Text.Trim) <> Nothing Then
+            tmpWhere &= " And usrAlias Like @parUsrAlias "
+            tmpParameters.Add(GetSqlParameter("@parUsrAlias", "%" & Server.HtmlEncode(ctl_usrAlias.Text.Trim) & "%", SqlDbType.VarChar))
+        End If
+
+        If Server.HtmlEncode(ctl_usrName.Text.Trim) <> Nothing Then
+            tmpWhere &= " And usrName Like @parUsrName "
+            tmpParameters.Add(GetSqlParameter("@parUsrName", "%" & Server.HtmlEncode(ctl_usrName.Text.Trim) & "%", SqlDbType.VarChar))
+        End If
+
+
+
+        tmpFunction = " Select * From sysBaseUser Where 1=1 "
+        tmpFunction += tmpWhere
+
+        Dim tmpDataTable As DataTable = GetDBTable(tmpFunction, tmpParameters)
+        With DataList1
+            .DataSource = tmpDataTable
+            .DataBind()
+
+        End With
+
+    End Sub
+End Class
