@@ -114,14 +114,14 @@ Partial Class FrmSysEnv
             Response.End()
         End If
 
+        ' Mode "2" shows the department selector and lists every department. Any other mode
+        ' lists only the user's current department.
+        If strModFlag = "2" Then
+            strShowFlag = "display:block"
+        Else
+            strShowFlag = "display:none"
+        End If
         If Not IsPostBack Then
-            ' Mode "2" shows the department selector and lists every department. Any other mode
-            ' lists only the user's current department.
-            If strModFlag = "2" Then
-                strShowFlag = "display:block"
-            Else
-                strShowFlag = "display:none"
-            End If
             GetDefYear()
             DDLDefYear.SelectedIndex = FindIdx(DDLDefYear.Items, intDefYear, False)
             DDLDefMonth.SelectedIndex = FindIdx(DDLDefMonth.Items, intDefMonth, False)
