@@ -72,6 +72,11 @@ Public Class Browser
             Select(Function(o) o.Groups(2).Value & If(o.Groups(1).Success, "*", "")).ToList()
     End Function
 
+    ' The __EVENTTARGET of the postback link that the given text follows (a grid's row or page link).
+    Public Function Target(ByVal after As String) As String
+        Return Regex.Match(Html, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)""" & Regex.Escape(after)).Groups(1).Value
+    End Function
+
     Private Shared Function Attr(ByVal tag As String, ByVal name As String) As String
         Dim m As Match = Regex.Match(tag, "\b" & name & "=""([^""]*)""")
         Return If(m.Success, m.Groups(1).Value, Nothing)
@@ -96,9 +101,13 @@ Public Class Browser
         End Using
     End Sub
 
+    Public Shared Function Unique(ByVal prefix As String) As String
+        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
+    End Function
+
     ' A new user in a department, with a unique account; returns the account (also the password).
     Public Shared Function NewUser(ByVal depCode As String, Optional ByVal name As String = "測試者") As String
-        Dim account As String = "u" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim account As String = Unique("u")
         Sql("Insert Into sysBaseUser (usrAlias, usrPwd, usrName, depCode) Values (@p0, @p0, @p1, @p2)", account, name, depCode)
         Return account
     End Function
