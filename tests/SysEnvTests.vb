@@ -30,6 +30,7 @@ Public Class SysEnvTests
         Dim year As String = Years(b)(0)
         b.Post(New NameValueCollection From {{"DDLDefYear", year}}, "DDLDefYear")
         b.Post(New NameValueCollection From {{"DDLDefMonth", "5"}}, "DDLDefMonth")
+        Assert.Equal(1, ToolsFun.MsDbFun.GetDbVal("Select Count(*) From sysBaseUser Where usrAlias = @p And usrDefYear Is Null", {New SqlParameter("@p", account)}, Nothing, Nothing, -1))
         b.Post(New NameValueCollection From {{"BtnSave", "儲存"}})
         Assert.Empty(b.Alerts())
 
