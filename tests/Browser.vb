@@ -89,17 +89,17 @@ Public Class Browser
         Return b
     End Function
 
-    ' Runs SQL on the database, with @p0, @p1, ... for the values.
-    Public Shared Sub Sql(ByVal sqlText As String, ParamArray values As Object())
-        Using conn As SqlConnection = ToolsFun.MsDbFun.NewConn(Nothing, Nothing)
-            conn.Open()
-            Dim cmd As New SqlCommand(sqlText, conn)
-            For i As Integer = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, If(values(i), DBNull.Value))
-            Next
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
+    ' Runs SQL on the database, with @p0, @p1, ... for the values; returns the first value.
+    Public Shared Function Sql(ByVal sqlText As String, ParamArray values As Object()) As Object
+        Return ToolsFun.MsDbFun.GetDbVal(sqlText, values.Select(Function(v, i) New SqlParameter("@p" & i, If(v, DBNull.Value))), Nothing, Nothing, -1)
+    End Function
+
+    ' A new department ("dep") or team ("tea") named "名稱" and its code; returns the code.
+    Public Shared Function NewCode(ByVal kind As String, Optional ByVal stopDate As String = Nothing) As String
+        Dim code As String = Unique(kind)
+        Sql("Insert Into " & If(kind = "dep", "basDep", "basTeam") & " (" & kind & "Code, " & kind & "Name, " & kind & "StopDate) Values (@p0, @p1, @p2)", code, "名稱" & code, stopDate)
+        Return code
+    End Function
 
     Public Shared Function Unique(ByVal prefix As String) As String
         Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)

@@ -22,14 +22,8 @@ Public Class SysCodeTests
         Return name
     End Function
 
-    Private Shared Function NewTeam() As String
-        Dim code As String = Browser.Unique("V")
-        Browser.Sql("Insert Into basTeam (teaCode, teaName) Values (@p0, @p1)", code, "隊" & code)
-        Return code
-    End Function
-
     Private Shared Function Count(ByVal name As String) As Integer
-        Return ToolsFun.MsDbFun.GetDbVal("Select Count(*) From basBaseData Where sysName = @p", {New SqlParameter("@p", name)}, Nothing, Nothing, -1)
+        Return Browser.Sql("Select Count(*) From basBaseData Where sysName = @p0", name)
     End Function
 
     ' The form shows the record, and the grid marks its row.
@@ -38,13 +32,13 @@ Public Class SysCodeTests
             Assert.Equal(typed(key), b.Field(key))
         Next
         Assert.Equal({team & "*"}, b.Options("DDLTeam"))
-        Assert.Contains(">隊" & team & "<", b.Html)
+        Assert.Contains(">名稱" & team & "<", b.Html)
         Assert.Contains("<td>V</td><td>" & typed("TBSysName") & "</td>", b.Html)
     End Sub
 
     <Fact>
     Public Sub AddedRecordIsFoundAgainWithAllItsFieldsAsTyped()
-        Dim team As String = NewTeam()
+        Dim team As String = Browser.NewCode("tea")
         Dim typed As New NameValueCollection From {{"TBSysName", Browser.Unique("S")}, {"TBOrgName", "臺北市政府"}, {"TBOrgAddr", "市府路1號"},
             {"TBSysPath", "/sys"}, {"TBOrgTel", "02-2720"}, {"TBOrgID", "ID123"}, {"TBOrgChief", "王首長"}, {"TBOrgNo", "NO456"},
             {"TBDefBank", "臺灣銀行"}, {"TBDefYear", "115"}, {"TBDefMonth", "3"}, {"TBTax", "0.05"}, {"TBTaxFree", "20000"}}
@@ -62,7 +56,7 @@ Public Class SysCodeTests
 
     <Fact>
     Public Sub EditKeepsTheTeamAndDeleteRemovesTheRecord()
-        Dim team As String = NewTeam()
+        Dim team As String = Browser.NewCode("tea")
         Dim name As String = NewRecord(Browser.Unique("E"), team)
         Dim b As Browser = Open()
         Locate(b, name)

@@ -8,13 +8,7 @@ Public Class SysEnvTests
     Private Shared Function NewMenu(ByVal mode As String) As String
         Dim strAlias As String = Browser.Unique("選單")
         Browser.Sql("Insert Into sysMenuBase (mnuAlias, mnuUrl, mnuMode) Values (@p0, 'FrmSysEnv.aspx', @p1)", strAlias, mode)
-        Return ToolsFun.MsDbFun.GetDbVal("Select PK_MnuNo From sysMenuBase Where mnuAlias = @p", {New SqlParameter("@p", strAlias)}, Nothing, Nothing, -1) & ""
-    End Function
-
-    Private Shared Function NewDep(ByVal stopDate As String) As String
-        Dim code As String = Browser.Unique("D")
-        Browser.Sql("Insert Into basDep (depCode, depName, depStopDate) Values (@p0, @p1, @p2)", code, "單位" & code, stopDate)
-        Return code
+        Return Browser.Sql("Select PK_MnuNo From sysMenuBase Where mnuAlias = @p0", strAlias) & ""
     End Function
 
     Private Shared Function Years(ByVal b As Browser) As String()
@@ -30,7 +24,7 @@ Public Class SysEnvTests
         Dim year As String = Years(b)(0)
         b.Post(New NameValueCollection From {{"DDLDefYear", year}}, "DDLDefYear")
         b.Post(New NameValueCollection From {{"DDLDefMonth", "5"}}, "DDLDefMonth")
-        Assert.Equal(1, ToolsFun.MsDbFun.GetDbVal("Select Count(*) From sysBaseUser Where usrAlias = @p And usrDefYear Is Null", {New SqlParameter("@p", account)}, Nothing, Nothing, -1))
+        Assert.Equal(1L, Browser.Sql("Select Count(*) From sysBaseUser Where usrAlias = @p0 And usrDefYear Is Null", account))
         b.Post(New NameValueCollection From {{"BtnSave", "儲存"}})
         Assert.Empty(b.Alerts())
 
@@ -46,14 +40,13 @@ Public Class SysEnvTests
         Browser.Sql("Update sysBaseUser Set usrDefYear = 100, usrDefMonth = 2 Where usrAlias = @p0", account)
         Dim b As Browser = Browser.SignIn(account, account, "FrmSysEnv.aspx?MenuID=" & NewMenu("mod=1"))
         b.Post(New NameValueCollection From {{"BtnClear", "清除"}})
-        Assert.Equal(1, ToolsFun.MsDbFun.GetDbVal("Select Count(*) From sysBaseUser Where usrAlias = @p And usrDefYear Is Null And usrDefMonth Is Null",
-                                                  {New SqlParameter("@p", account)}, Nothing, Nothing, -1))
+        Assert.Equal(1L, Browser.Sql("Select Count(*) From sysBaseUser Where usrAlias = @p0 And usrDefYear Is Null And usrDefMonth Is Null", account))
     End Sub
 
     <Fact>
     Public Sub OnlyAKnownMenuOpensThePage()
         Dim menu As String = NewMenu("mod=1")
-        Dim strAlias As String = ToolsFun.MsDbFun.GetDbVal("Select mnuAlias From sysMenuBase Where PK_MnuNo = " & menu, Nothing, Nothing, Nothing, -1)
+        Dim strAlias As String = Browser.Sql("Select mnuAlias From sysMenuBase Where PK_MnuNo = @p0", menu)
         Dim b As Browser = Browser.SignIn("admin", "admin")
         For Each query As String In {"MenuID=" & menu, "MenuAlias=" & Uri.EscapeDataString(strAlias.Substring(2)) & "&MenuID=999999"}
             b.Get("FrmSysEnv.aspx?" & query)
@@ -80,7 +73,7 @@ Public Class SysEnvTests
 
     <Fact>
     Public Sub DepartmentListsFollowTheModeAndChoosingOneSetsTheSession()
-        Dim dep As String = NewDep(Nothing), stopped As String = NewDep("2000/12/31"), later As String = NewDep("2999/12/31")
+        Dim dep As String = Browser.NewCode("dep"), stopped As String = Browser.NewCode("dep", "2000/12/31"), later As String = Browser.NewCode("dep", "2999/12/31")
         Dim account As String = Browser.NewUser(dep)
         Dim b As Browser = Browser.SignIn(account, account, "FrmSysEnv.aspx?MenuID=" & NewMenu("mod=1"))
         Assert.Equal({dep & "*"}, b.Options("DDLChangeDep"))

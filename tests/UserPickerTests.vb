@@ -8,15 +8,9 @@ Public Class UserPickerTests
         Return b.Post(New NameValueCollection From {{"ctl_DepCode", dep}, {"ctl_usrAlias", account}, {"ctl_usrName", name}, {"btnList", "查詢"}})
     End Function
 
-    Private Shared Function NewDep() As String
-        Dim code As String = Browser.Unique("D")
-        Browser.Sql("Insert Into basDep (depCode, depName) Values (@p0, @p1)", code, "部門" & code)
-        Return code
-    End Function
-
     <Fact>
     Public Sub DepartmentAndPartOfANameFindJustThatUser()
-        Dim dep1 As String = NewDep(), dep2 As String = NewDep()
+        Dim dep1 As String = Browser.NewCode("dep"), dep2 As String = Browser.NewCode("dep")
         Dim wang As String = Browser.NewUser(dep1, "王小明"), lee As String = Browser.NewUser(dep1, "李大同"), wang2 As String = Browser.NewUser(dep2, "王小明")
         Dim b As Browser = Browser.SignIn("admin", "admin", "FrmSysBaseUserPicker.aspx")
         Assert.Contains("value="""">......</option>", b.Html)
@@ -29,7 +23,7 @@ Public Class UserPickerTests
 
     <Fact>
     Public Sub EachFilterAloneAndNoneAtAll()
-        Dim dep1 As String = NewDep(), dep2 As String = NewDep()
+        Dim dep1 As String = Browser.NewCode("dep"), dep2 As String = Browser.NewCode("dep")
         Dim a As String = Browser.NewUser(dep1, "陳阿土"), c As String = Browser.NewUser(dep2, "林阿花")
         Dim html As String = Find(dep1, "", "")
         Assert.Contains(a, html) : Assert.DoesNotContain(c, html)
