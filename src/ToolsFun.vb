@@ -44,7 +44,6 @@ Namespace Global.ToolsFun
             Try
                 parWork(parCmd)
             Finally
-                parCmd.Parameters.Clear()
                 If blnOpen Then parCmd.Connection.Close()
             End Try
         End Sub
