@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.Security.Cryptography
 Imports System.Web
 Imports ToolsFun.MsDbFun
 
@@ -21,11 +22,24 @@ Namespace Global.DB.SystemData.DAT
 
     Public Class SysDataDT
 
-        '帳號密碼相符的使用者 (含部門名稱)
+        '帳號密碼相符的使用者 (含部門名稱); usrPwd 存的是 HashPassword 的結果
         Public Shared Function CheckLogin(ByVal parAccount As String, ByVal parPassword As String, ByVal parSysNo As Integer, ByVal parCheckPwd As Boolean) As DataTable
-            Return GetDbTable("Select U.*, D.depName From sysBaseUser U Left Join basDep D On D.depCode = U.depCode " &
-                              "Where U.usrAlias = @parAccount And U.usrPwd = @parPassword",
-                              {New SqlParameter("@parAccount", parAccount), New SqlParameter("@parPassword", parPassword)}, Nothing, Nothing, -1)
+            Dim dt As DataTable = GetDbTable("Select U.*, D.depName From sysBaseUser U Left Join basDep D On D.depCode = U.depCode " &
+                              "Where U.usrAlias = @parAccount",
+                              {New SqlParameter("@parAccount", parAccount)}, Nothing, Nothing, -1)
+            For Each dr As DataRow In dt.Select()
+                If (dr("usrPwd") & "").IndexOf(":"c) < 0 OrElse HashPassword(parPassword, dr("usrPwd")) <> dr("usrPwd") Then dt.Rows.Remove(dr)
+            Next
+            Return dt
+        End Function
+
+        '密碼雜湊 PBKDF2-SHA256, 存為 "Base64(salt):Base64(雜湊)"; 比對時 parStored 給已存的值, 沿用其 salt
+        Public Shared Function HashPassword(ByVal parPassword As String, Optional ByVal parStored As String = Nothing) As String
+            Dim salt(15) As Byte
+            If parStored Is Nothing Then RandomNumberGenerator.Create().GetBytes(salt) Else salt = Convert.FromBase64String(parStored.Split(":"c)(0))
+            Using kdf As New Rfc2898DeriveBytes(parPassword, salt, 100000, HashAlgorithmName.SHA256)
+                Return Convert.ToBase64String(salt) & ":" & Convert.ToBase64String(kdf.GetBytes(32))
+            End Using
         End Function
 
         '系統基本資料; 存檔時 OrgID 存於 sysOrgNo, OrgNo 存於 sysOrgID, 此處對應回來

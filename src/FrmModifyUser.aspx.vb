@@ -57,7 +57,7 @@ Public Class FrmModifyUser
 
                     With cmdQuery
                         .CommandText = "Update sysBaseUser set usrPwd =@parPass where usrAlias =@parUserID "
-                        .Parameters.Add("@parPass", Trim(TBNewPassWord.Text))
+                        .Parameters.Add("@parPass", DB.SystemData.DAT.SysDataDT.HashPassword(Trim(TBNewPassWord.Text)))
                         .Parameters.Add("@parUserID", Trim(TBUserName.Text))
 
 

@@ -108,7 +108,7 @@ Public Class Browser
     ' A new user in a department, with a unique account; returns the account (also the password).
     Public Shared Function NewUser(ByVal depCode As String, Optional ByVal name As String = "測試者") As String
         Dim account As String = Unique("u")
-        Sql("Insert Into sysBaseUser (usrAlias, usrPwd, usrName, depCode) Values (@p0, @p0, @p1, @p2)", account, name, depCode)
+        Sql("Insert Into sysBaseUser (usrAlias, usrPwd, usrName, depCode) Values (@p0, @p1, @p2, @p3)", account, DB.SystemData.DAT.SysDataDT.HashPassword(account), name, depCode)
         Return account
     End Function
 

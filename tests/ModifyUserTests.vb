@@ -14,6 +14,7 @@ Public Class ModifyUserTests
         Dim b As Browser = Browser.SignIn(account, account, "FrmModifyUser.aspx")
         Assert.Equal(account, b.Field("TBUserName"))
         Assert.Equal({"密碼更新完畢。"}, Change(b, account, "新密碼1", "新密碼1"))
+        Assert.DoesNotContain("新密碼1", Browser.Sql("Select usrPwd From sysBaseUser Where usrAlias = @p0", account) & "")
         Assert.Equal({"登入成功。"}, Browser.SignIn(account, "新密碼1").Alerts())
         Assert.Equal({"帳號或密碼錯誤！"}, Browser.SignIn(account, account).Alerts())
     End Sub
