@@ -31,17 +31,17 @@ Public Class FrmSysBaseUserPicker
 
         If Server.HtmlEncode(ctl_DepCode.SelectedValue) <> Nothing Then
             tmpWhere &= " And depCode=@parDepCode "
-            tmpParameters.Add(GetSqlParameter("@parDepCode", Server.HtmlEncode(ctl_DepCode.SelectedValue), SqlDbType.VarChar))
+            tmpParameters.Add(GetSqlParameter("@parDepCode", ctl_DepCode.SelectedValue, SqlDbType.VarChar))
         End If
 
         If Server.HtmlEncode(ctl_usrAlias.Text.Trim) <> Nothing Then
             tmpWhere &= " And usrAlias Like @parUsrAlias "
-            tmpParameters.Add(GetSqlParameter("@parUsrAlias", "%" & Server.HtmlEncode(ctl_usrAlias.Text.Trim) & "%", SqlDbType.VarChar))
+            tmpParameters.Add(GetSqlParameter("@parUsrAlias", "%" & ctl_usrAlias.Text.Trim & "%", SqlDbType.VarChar))
         End If
 
         If Server.HtmlEncode(ctl_usrName.Text.Trim) <> Nothing Then
             tmpWhere &= " And usrName Like @parUsrName "
-            tmpParameters.Add(GetSqlParameter("@parUsrName", "%" & Server.HtmlEncode(ctl_usrName.Text.Trim) & "%", SqlDbType.VarChar))
+            tmpParameters.Add(GetSqlParameter("@parUsrName", "%" & ctl_usrName.Text.Trim & "%", SqlDbType.VarChar))
         End If
 
 
