@@ -9,21 +9,17 @@ Public Class FrmSysBaseUserPicker
 
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         If Not IsPostBack Then
-            Dim webDDLmg As DropDownList
-            Dim cConn As SqlClient.SqlConnection = Nothing
             '取得部份代碼內容--------------------------------------------------
-            Dim tblCodeSupplier As DataTable = DB.DbSum.DAT.BaseCodeDT.GetDepCodeDT(Nothing, Nothing, Nothing, Nothing, cConn)
+            Dim tblDepCode As DataTable = DB.DbSum.DAT.BaseCodeDT.GetDepCodeDT(Nothing, Nothing, Nothing, Nothing, Nothing)
 
-            webDDLmg = ctl_DepCode
-            WebDDListFun.SetItems(webDDLmg, tblCodeSupplier, "......", Nothing, False, False)
-            ctl_DepCode = webDDLmg
+            WebDDListFun.SetItems(ctl_DepCode, tblDepCode, "......", Nothing, False, False)
         End If
     End Sub
 
     Protected Sub btnList_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnList.Click
 
 
-        Dim tmpFunction As String
+        Dim tmpSql As String
         Dim tmpWhere As String
 
 
@@ -46,10 +42,10 @@ Public Class FrmSysBaseUserPicker
 
 
 
-        tmpFunction = " Select * From sysBaseUser Where 1=1 "
-        tmpFunction += tmpWhere
+        tmpSql = " Select * From sysBaseUser Where 1=1 "
+        tmpSql += tmpWhere
 
-        Dim tmpDataTable As DataTable = GetDBTable(tmpFunction, tmpParameters)
+        Dim tmpDataTable As DataTable = GetDBTable(tmpSql, tmpParameters)
         With DataList1
             .DataSource = tmpDataTable
             .DataBind()
