@@ -30,7 +30,7 @@ Public Class FrmModifyUser
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles MyBase.Load
-        DB.LSBAct.DAT.BasicData.CheckSession(Me, Session("default_UserName"), CStr(1))
+        DB.LSBAct.DAT.BasicData.CheckSession(Me, Session("default_UserName"), "1")
         TBUserName.Text = Session("Default_UserAccount")
 
 
