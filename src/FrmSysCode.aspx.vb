@@ -99,8 +99,7 @@ Public Class FrmSysCode
     End Sub
 
     Private Sub GetCurrentData(Optional ByVal parSysName As String = Nothing, Optional ByVal parWhereTxt As String = Nothing, Optional ByVal parOrderTxt As String = Nothing)
-        Dim objDT As New DataTable
-        objDT = DB.SystemData.DAT.SysDataDT.GetSysDataDT(parSysName, parWhereTxt, parOrderTxt)
+        Dim objDT As DataTable = DB.SystemData.DAT.SysDataDT.GetSysDataDT(parSysName, parWhereTxt, parOrderTxt)
         With objDT
             If .Rows.Count > 0 Then
                 ShowGridSelectData(.Rows(0))
@@ -111,9 +110,8 @@ Public Class FrmSysCode
     End Sub
 
     Private Sub MoveToCurrentData(Optional ByVal parSysName As String = Nothing, Optional ByVal parWhereTxt As String = Nothing, Optional ByVal parOrderTxt As String = Nothing)
-        Dim objDT As New DataTable
+        Dim objDT As DataTable = DB.SystemData.DAT.SysDataDT.GetSysDataDT(, parWhereTxt, parOrderTxt)
         Dim intI As Integer
-        objDT = DB.SystemData.DAT.SysDataDT.GetSysDataDT(, parWhereTxt, parOrderTxt)
         With objDT
             If .Rows.Count > 0 Then
                 For intI = 0 To .Rows.Count - 1
@@ -154,7 +152,7 @@ Public Class FrmSysCode
                     MoveToCurrentData(strAddID, FindSqlText())
                     strAddID = Nothing
                 Else
-                    GetCurrentData(CStr(Me.DataGrid1.Items(DataGrid1.SelectedIndex).Cells(1).Text), FindSqlText())
+                    GetCurrentData(Me.DataGrid1.Items(DataGrid1.SelectedIndex).Cells(1).Text, FindSqlText())
                 End If
                 Me.DataGrid1.Items(Me.DataGrid1.SelectedIndex).Cells(0).Text = "V"
             Else
