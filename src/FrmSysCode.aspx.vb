@@ -15,7 +15,7 @@ Public Class FrmSysCode
     Private objMasterDT As DataTable = New DataTable
     Private BindFlag As Boolean = False
     Dim strAddID, strAddOrg As String
-    Dim intWYear As Integer
+    Dim intDefYear As Integer
 #Region "Windows Form 設計工具產生的程式碼 "
 
     '  windows Form 設計工具所需的呼叫。
@@ -35,7 +35,7 @@ Public Class FrmSysCode
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         BtnExit.Visible = False
         BtnPrint.Visible = False
-        intWYear = CType(Session("Default_Year"), Integer)
+        intDefYear = CType(Session("Default_Year"), Integer)
         If Not IsPostBack Then
             LoadDataSet(, FindSqlText())
             BtnSaveStatus()
