@@ -425,10 +425,8 @@ Public Class FrmSysCode
 
     Private Function CheckDataExistStatus(ByVal parID As String) As Integer
         Dim strSql As String
-        Dim objConn As System.Data.SqlClient.SqlConnection = Nothing
-        Dim objTrans As SqlTransaction = Nothing
         strSql = " Select * from 部門名稱 where 隊別代碼='" & Replace(DataGrid1.Items(DataGrid1.SelectedIndex).Cells(1).Text, "'", "''") & "' "
-        If MsDbFun.GetDbVal(strSql, Nothing, objConn, objTrans, -1) & "" = "" Then
+        If MsDbFun.GetDbVal(strSql, Nothing, Nothing, Nothing, -1) & "" = "" Then
             Return 0
         Else
             Return 1
